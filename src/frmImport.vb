@@ -61,7 +61,7 @@ Friend Class frmImport
                     ' Items are added in entry order from 0 to Count-1, which keeps each list
                     ' index equal to its mImportExport entry index.
                     For intIdx = 0 To mImportExport.Count - 1
-                        lstAvailCmds.Items.Add(mImportExport.Item(intIdx))
+                        lstAvailCmds.Items.Add(mImportExport(intIdx))
                     Next
                 Else
                     DisplayMessage("No importable files found in this directory", "Files Not Found", MessageBoxButtons.OK, MessageBoxIcon.Warning, Nothing)
@@ -113,7 +113,7 @@ Friend Class frmImport
             If mImportExport.Count <> 0 Then
 
                 For intIdx = 0 To mImportExport.Count - 1
-                    lstAvailCmds.Items.Add(mImportExport.Item(intIdx))
+                    lstAvailCmds.Items.Add(mImportExport(intIdx))
                 Next
             Else
                 DisplayMessage("No importable files found in this directory:" & gcstr2CrLf & gstrUserDataPath, "Files Not Found", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, Me)
@@ -172,7 +172,7 @@ Friend Class frmImport
                     intRemaining = intRemaining + 1
                     'get the command helper function
                     strFunc = mImportExport.Command(intIdx)
-                    strXMessage = mImportExport.Item(intIdx)
+                    strXMessage = mImportExport(intIdx)
                     Try
                         ' The registercfg entry is deferred until every other selected file has
                         ' been sent. If several registercfg entries are selected, only the last
