@@ -234,7 +234,7 @@ Friend Class frmExport
                         ElseIf cmd = "vMaintenance&dataset=Item" Then
                             'CGI Application will be in the XML file element
                             If gblnSuperSize Then
-                                If Not ExportXML(cmd, gstrUserDataPath, mImportExport.CGIApplication(i + 1)) Then
+                                If Not ExportXML(cmd, gstrUserDataPath, mImportExport.CGIApplication(i)) Then
                                     failcount += 1
                                 End If
                             Else
@@ -408,8 +408,8 @@ Friend Class frmExport
                 ElseIf rslt = DialogResult.Cancel Then 'Cancel
                     Throw New ApplicationException("User Cancelled")
                 Else
-                    If IO.File.Exists("u" & cmd.Substring(1)) Then
-                        IO.File.Delete("u" & cmd.Substring(1))
+                    If IO.File.Exists(gstrUserDataPath & "u" & cmd.Substring(1) & MakeCorrectFileName(gstrHostAddress, False) & ".xml") Then
+                        IO.File.Delete(gstrUserDataPath & "u" & cmd.Substring(1) & MakeCorrectFileName(gstrHostAddress, False) & ".xml")
                     End If
                 End If
             End If
