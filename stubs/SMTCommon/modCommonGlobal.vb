@@ -73,39 +73,49 @@ Public Module modCommonGlobal
         End Try
     End Sub
 
+    ''' <summary>Forms that GetFormPosition has placed.</summary>
+    Private ReadOnly mcolPlaced As New Runtime.CompilerServices.ConditionalWeakTable(Of Form, Object)
+
     ''' <summary>
     ''' Puts the form where SaveFormPosition left it (and sizes it when blnSize), from the registry
     ''' key gstrApplicationKey\FormName.
     ''' </summary>
     Public Sub GetFormPosition(ByVal frm As Form, ByVal blnSize As Boolean)
         Dim lclsRegistry As New clsRegistry
+        Dim lobjBounds As Rectangle = frm.Bounds
 
         With lclsRegistry
             .ClassKey = RegistryHive.CurrentUser
             .SectionKey = gstrApplicationKey & "\" & frm.Name
             .ValueKey = "Left"
-            If Not .ValueExists Then Exit Sub
-            frm.StartPosition = FormStartPosition.Manual
-            frm.Left = .KeyIntegerValue
-            .ValueKey = "Top"
-            frm.Top = .KeyIntegerValue
-            .ValueKey = "Width"
-            If blnSize AndAlso .ValueExists Then
-                frm.Width = .KeyIntegerValue
-                .ValueKey = "Height"
-                frm.Height = .KeyIntegerValue
+            If .ValueExists Then
+                lobjBounds.X = .KeyIntegerValue
+                .ValueKey = "Top"
+                lobjBounds.Y = .KeyIntegerValue
+                .ValueKey = "Width"
+                If blnSize AndAlso .ValueExists Then
+                    lobjBounds.Width = .KeyIntegerValue
+                    .ValueKey = "Height"
+                    lobjBounds.Height = .KeyIntegerValue
+                End If
+                frm.StartPosition = FormStartPosition.Manual
+                frm.Bounds = lobjBounds
             End If
         End With
+        mcolPlaced.Remove(frm)
+        mcolPlaced.Add(frm, Nothing)
     End Sub
 
     ''' <summary>
-    ''' Saves the place (and the size when blnSize) of a shown, normal window; moves made while
-    ''' the program starts or the form is built are not saved.
+    ''' Saves the place (and the size when blnSize) of a normal window. Moves made while the program
+    ''' starts, or before GetFormPosition has placed the form (while its window is made), are not
+    ''' saved.
     ''' </summary>
     Public Sub SaveFormPosition(ByVal frm As Form, ByVal blnSize As Boolean)
         Dim lclsRegistry As New clsRegistry
+        Dim lobjPlaced As Object = Nothing
 
-        If gblnIsInitializing OrElse Not frm.IsHandleCreated OrElse frm.WindowState <> FormWindowState.Normal Then Exit Sub
+        If gblnIsInitializing OrElse Not mcolPlaced.TryGetValue(frm, lobjPlaced) OrElse frm.WindowState <> FormWindowState.Normal Then Exit Sub
         With lclsRegistry
             .ClassKey = RegistryHive.CurrentUser
             .SectionKey = gstrApplicationKey & "\" & frm.Name
@@ -123,12 +133,13 @@ Public Module modCommonGlobal
     End Sub
 
     ''' <summary>
-    ''' Copies the site controller addresses of the old INI file (SMTCommon.ini beside the program,
-    ''' lines IP0=address, IP1=address...) into the registry list gstrCommonKey\IPList.
+    ''' Copies the site controller addresses of the old INI file (Ixdara\SMT Common\SMTCommon.ini in
+    ''' the common application data folder, lines IP0=address, IP1=address...) into the registry list
+    ''' gstrCommonKey\IPList.
     ''' </summary>
     Public Sub ConvertINIInfo()
         Dim lclsRegistry As New clsRegistry
-        Dim lstrIniFile As String = gstrStartupPath & "SMTCommon.ini"
+        Dim lstrIniFile As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Ixdara\SMT Common\SMTCommon.ini"
         Dim lintCount As Integer = 0
 
         If Not File.Exists(lstrIniFile) Then Exit Sub

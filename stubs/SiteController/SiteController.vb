@@ -14,7 +14,7 @@ Imports System.Threading
 Public Class SiteControllerServer
     Private ReadOnly mintPort As Integer
     Private ReadOnly mstrFolder As String
-    Private ReadOnly mobjListener As New HttpListener
+    Private mobjListener As HttpListener
     Private ReadOnly mcolSessions As New Dictionary(Of String, String)
 
     Private Class FaultException
@@ -29,26 +29,48 @@ Public Class SiteControllerServer
         mstrFolder = strFolder
     End Sub
 
-    ''' <summary>Makes the certificate Mono's HttpListener reads for the port, then listens.</summary>
+    ''' <summary>
+    ''' Listens with the certificate Mono's HttpListener reads for the port, made first when missing.
+    ''' Mono cannot use some keys (a part with a leading zero byte), so a key that fails its own
+    ''' handshake is replaced.
+    ''' </summary>
     Public Sub Start()
         Dim lstrCertDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "httplistener")
         Dim lstrCert As String = Path.Combine(lstrCertDir, mintPort & ".cer")
 
-        If Not File.Exists(lstrCert) Then
-            Dim lstrKey As String = Path.GetTempFileName()
-            Dim lstrPem As String = Path.GetTempFileName()
-            Directory.CreateDirectory(lstrCertDir)
-            Openssl("req -x509 -newkey rsa:2048 -nodes -keyout """ & lstrKey & """ -out """ & lstrPem & """ -days 3650 -subj /CN=127.0.0.1 -addext subjectAltName=IP:127.0.0.1,DNS:localhost")
-            Openssl("rsa -in """ & lstrKey & """ -outform PVK -pvk-none -out """ & Path.ChangeExtension(lstrCert, ".pvk") & """")
-            Openssl("x509 -in """ & lstrPem & """ -outform DER -out """ & lstrCert & """")
-            File.Delete(lstrKey)
-            File.Delete(lstrPem)
-        End If
-        mobjListener.Prefixes.Add("https://127.0.0.1:" & mintPort & "/")
-        mobjListener.Start()
+        For lintTry As Integer = 1 To 5
+            If Not File.Exists(lstrCert) Then
+                Dim lstrKey As String = Path.GetTempFileName()
+                Dim lstrPem As String = Path.GetTempFileName()
+                Directory.CreateDirectory(lstrCertDir)
+                Openssl("req -x509 -newkey rsa:2048 -nodes -keyout """ & lstrKey & """ -out """ & lstrPem & """ -days 3650 -subj /CN=127.0.0.1 -addext subjectAltName=IP:127.0.0.1,DNS:localhost")
+                Openssl("rsa -in """ & lstrKey & """ -outform PVK -pvk-none -out """ & Path.ChangeExtension(lstrCert, ".pvk") & """")
+                Openssl("x509 -in """ & lstrPem & """ -outform DER -out """ & lstrCert & """")
+                File.Delete(lstrKey)
+                File.Delete(lstrPem)
+            End If
+            mobjListener = New HttpListener
+            mobjListener.Prefixes.Add("https://127.0.0.1:" & mintPort & "/")
+            mobjListener.Start()
+            If HandshakeWorks() Then Exit For
+            mobjListener.Close()
+            File.Delete(lstrCert)
+        Next
         Dim lobjThread As New Thread(AddressOf Listen) With {.IsBackground = True}
         lobjThread.Start()
     End Sub
+
+    Private Function HandshakeWorks() As Boolean
+        Try
+            Using lobjClient As New Sockets.TcpClient("127.0.0.1", mintPort),
+                  lobjTls As New Security.SslStream(lobjClient.GetStream(), False, Function(sender, cert, chain, errors) True)
+                lobjTls.AuthenticateAsClient("127.0.0.1")
+            End Using
+            Return True
+        Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is System.Security.Authentication.AuthenticationException
+            Return False
+        End Try
+    End Function
 
     Private Shared Sub Openssl(ByVal strArgs As String)
         Using lobjProcess As Process = Process.Start(New ProcessStartInfo("openssl", strArgs) With {.UseShellExecute = False, .RedirectStandardError = True})
