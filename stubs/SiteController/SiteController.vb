@@ -101,9 +101,14 @@ Public Class SiteControllerServer
                 lstrAnswer = New XElement("fault", ex.Message).ToString
             End Try
             Dim bytAnswer As Byte() = Encoding.UTF8.GetBytes(lstrAnswer)
-            lobjContext.Response.ContentType = "text/xml; charset=utf-8"
-            lobjContext.Response.OutputStream.Write(bytAnswer, 0, bytAnswer.Length)
-            lobjContext.Response.Close()
+            Try
+                lobjContext.Response.ContentType = "text/xml; charset=utf-8"
+                lobjContext.Response.ContentLength64 = bytAnswer.Length
+                lobjContext.Response.OutputStream.Write(bytAnswer, 0, bytAnswer.Length)
+                lobjContext.Response.Close()
+            Catch ex As Exception
+                ' The client hung up before the whole answer was sent.
+            End Try
         Loop
     End Sub
 
