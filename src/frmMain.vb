@@ -393,7 +393,7 @@ Partial Public Class frmMain
 
     Private Sub mnuOptionsAppFiles_Click(sender As System.Object, e As System.EventArgs) Handles mnuOptionsAppFiles.Click
         If DisplayMessage("Windows Explorer will be opened to the folder containing the application's auxiliary files. This location cannot be changed.", "Notice", MessageBoxButtons.OKCancel, MessageBoxIcon.Information, Nothing) = System.Windows.Forms.DialogResult.OK Then
-            Process.Start("explorer.exe", gstrAppDataPath)
+            Process.Start("explorer.exe", """" & gstrAppDataPath.TrimEnd("\"c) & """")
         End If
     End Sub
 
