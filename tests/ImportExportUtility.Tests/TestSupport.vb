@@ -103,6 +103,8 @@ Public MustInherit Class AppTest
         gstrUserDataPath = ""
         gblnDebugMode = False
         gstrMSPWCPath = ""
+        gfrmExport = Nothing
+        gfrmImport = Nothing
         gHttpConn.Cookie = ""
         StartSiteController()
     End Sub
@@ -140,6 +142,33 @@ Public MustInherit Class AppTest
             Application.DoEvents()
             Return dlg.Seen
         End Using
+    End Function
+
+    ''' <summary>Selects the named items of an export or import window's list.</summary>
+    Private Shared Sub SelectItems(list As ListBox, items As String())
+        list.ClearSelected()
+        For Each item In items
+            list.SetSelected(list.Items.IndexOf(item), True)
+        Next
+    End Sub
+
+    ''' <summary>Exports the named items from Export Data (opened when not open yet).</summary>
+    Protected Function Export(items As String(), ParamArray answers() As Action(Of Form)) As List(Of String)
+        If gfrmExport Is Nothing OrElse gfrmExport.IsDisposed Then gfrmMain.mnuExport.PerformClick()
+        SelectItems(gfrmExport.lstAvailCmds, items)
+        Return Answering(Sub() gfrmExport.cmdExport.PerformClick(), answers)
+    End Function
+
+    ''' <summary>Imports the named items from the open Import Data window.</summary>
+    Protected Function Import(items As String(), ParamArray answers() As Action(Of Form)) As List(Of String)
+        SelectItems(gfrmImport.lstAvailCmds, items)
+        Return Answering(Sub() gfrmImport.cmdImport.PerformClick(), answers)
+    End Function
+
+    Protected Shared Function Xml(text As String) As String
+        Dim doc As New XmlDocument
+        doc.LoadXml(text)
+        Return doc.OuterXml
     End Function
 
     ''' <summary>The stand-in refuses the cookie: its session has ended there.</summary>
