@@ -13,6 +13,18 @@ Public Class clsRegistry
         Return lobjBase.OpenSubKey(SectionKey, False)
     End Function
 
+    Private Function ReadValue() As Object
+        Using lobjKey As RegistryKey = OpenSection(False)
+            Return If(lobjKey Is Nothing, Nothing, lobjKey.GetValue(ValueKey))
+        End Using
+    End Function
+
+    Private Sub WriteValue(ByVal objValue As Object, ByVal enuKind As RegistryValueKind)
+        Using lobjKey As RegistryKey = OpenSection(True)
+            lobjKey.SetValue(ValueKey, objValue, enuKind)
+        End Using
+    End Sub
+
     Public ReadOnly Property KeyExists As Boolean
         Get
             Using lobjKey As RegistryKey = OpenSection(False)
@@ -23,9 +35,7 @@ Public Class clsRegistry
 
     Public ReadOnly Property ValueExists As Boolean
         Get
-            Using lobjKey As RegistryKey = OpenSection(False)
-                Return lobjKey IsNot Nothing AndAlso lobjKey.GetValue(ValueKey) IsNot Nothing
-            End Using
+            Return ReadValue() IsNot Nothing
         End Get
     End Property
 
@@ -36,31 +46,21 @@ Public Class clsRegistry
     ''' <summary>The value as text; "" when it is missing.</summary>
     Public Property KeyStringValue As String
         Get
-            Using lobjKey As RegistryKey = OpenSection(False)
-                If lobjKey Is Nothing Then Return ""
-                Return CStr(lobjKey.GetValue(ValueKey, ""))
-            End Using
+            Return CStr(If(ReadValue(), ""))
         End Get
         Set(ByVal value As String)
-            Using lobjKey As RegistryKey = OpenSection(True)
-                lobjKey.SetValue(ValueKey, value, RegistryValueKind.String)
-            End Using
+            WriteValue(value, RegistryValueKind.String)
         End Set
     End Property
 
     ''' <summary>The value as a number; 0 when it is missing or not a number.</summary>
     Public Property KeyIntegerValue As Integer
         Get
-            Using lobjKey As RegistryKey = OpenSection(False)
-                If lobjKey Is Nothing Then Return 0
-                Dim lobjValue As Object = lobjKey.GetValue(ValueKey, 0)
-                Return If(IsNumeric(lobjValue), CInt(lobjValue), 0)
-            End Using
+            Dim lobjValue As Object = ReadValue()
+            Return If(IsNumeric(lobjValue), CInt(lobjValue), 0)
         End Get
         Set(ByVal value As Integer)
-            Using lobjKey As RegistryKey = OpenSection(True)
-                lobjKey.SetValue(ValueKey, value, RegistryValueKind.DWord)
-            End Using
+            WriteValue(value, RegistryValueKind.DWord)
         End Set
     End Property
 End Class

@@ -41,6 +41,7 @@ Public Class StartTests
             Assert.Equal("10.1.1.5", Value("SMT Common\IPList", "IP0"))
         Finally
             File.Delete(ini)
+            File.Delete(Path.Combine(logs, "new.log"))
         End Try
     End Sub
 
