@@ -3,8 +3,8 @@
 Friend Module modFormLayout
     ''' <summary>Adds a captioned field on row intRow of a dialog and returns the field.</summary>
     Friend Function AddField(Of T As Control)(ByVal frm As Form, ByVal strCaption As String, ByVal ctl As T, ByVal intRow As Integer) As T
-        frm.Controls.Add(New Label With {.Text = strCaption, .Left = 12, .Top = 15 + intRow * 30, .Width = 120})
-        ctl.SetBounds(135, 12 + intRow * 30, 190, 22)
+        frm.Controls.Add(New Label With {.Text = strCaption, .Left = 12, .Top = 15 + intRow * 30, .Width = 140})
+        ctl.SetBounds(155, 12 + intRow * 30, 190, 22)
         frm.Controls.Add(ctl)
         Return ctl
     End Function
@@ -15,12 +15,12 @@ Friend Module modFormLayout
         frm.MaximizeBox = False
         frm.MinimizeBox = False
         frm.StartPosition = FormStartPosition.CenterParent
-        cmdOK.SetBounds(160, 20 + intRows * 30, 80, 26)
-        cmdCancel.SetBounds(245, 20 + intRows * 30, 80, 26)
+        cmdOK.SetBounds(180, 20 + intRows * 30, 80, 26)
+        cmdCancel.SetBounds(265, 20 + intRows * 30, 80, 26)
         cmdCancel.DialogResult = DialogResult.Cancel
         frm.Controls.AddRange({cmdOK, cmdCancel})
         frm.AcceptButton = cmdOK
         frm.CancelButton = cmdCancel
-        frm.ClientSize = New Size(340, 60 + intRows * 30)
+        frm.ClientSize = New Size(360, 60 + intRows * 30)
     End Sub
 End Module
