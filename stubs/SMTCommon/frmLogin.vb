@@ -8,9 +8,9 @@ Imports Microsoft.Win32
 Public Class frmLogin
     Inherits Form
 
-    Friend WithEvents cboAddress As New ComboBox With {.Name = "cboAddress"}
-    Friend WithEvents txtUser As New TextBox With {.Name = "txtUser"}
-    Friend WithEvents txtPassword As New TextBox With {.Name = "txtPassword", .PasswordChar = "*"c}
+    Friend cboAddress As New ComboBox With {.Name = "cboAddress"}
+    Friend txtUser As New TextBox With {.Name = "txtUser"}
+    Friend txtPassword As New TextBox With {.Name = "txtPassword", .PasswordChar = "*"c}
     Friend WithEvents cmdOK As New Button With {.Name = "cmdOK", .Text = "OK"}
     Private mclsRegistry As New clsRegistry With {.ClassKey = RegistryHive.CurrentUser}
 

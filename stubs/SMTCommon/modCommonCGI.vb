@@ -5,6 +5,13 @@ Imports System.Text
 
 Public Module modCommonCGI
 
+    ''' <summary>Points gHttpConn at the logged-on session.</summary>
+    Private Sub UseSession()
+        gHttpConn.SSL = gblnSSL
+        gHttpConn.SiteIP = gstrHostAddress
+        gHttpConn.Cookie = gstrCookie
+    End Sub
+
     ''' <summary>
     ''' Gets the data set of strCmd and returns its XML. The answer is saved in strFolder as the
     ''' item's file (the command less its prefix, + ".xml"); without blnSave it is not kept.
@@ -14,13 +21,13 @@ Public Module modCommonCGI
     Public Function RetrieveXML(ByVal strCmd As String, ByVal blnSave As Boolean, ByVal strFolder As String, ByVal strRequestOrCGI As String, ByVal strParams As String) As String
         Dim lstrFolder As String = If(blnSave, strFolder, Path.GetTempPath())
         Dim lobjRequest As New XmlDocument
+        Dim lstrFile As String
 
         strCmd &= strParams
+        lstrFile = lstrFolder & clsHttpConnection.DataFileName(strCmd)
         Try
+            UseSession()
             With gHttpConn
-                .SSL = gblnSSL
-                .SiteIP = gstrHostAddress
-                .Cookie = gstrCookie
                 If strCmd = "vPLUs" OrElse strCmd = "vPLUUpdateStatus" Then .CGIApplication = .CGIPLU
                 If strRequestOrCGI.StartsWith("<") Then
                     lobjRequest.LoadXml(strRequestOrCGI)
@@ -30,8 +37,8 @@ Public Module modCommonCGI
                     If Not .ExportGetData(lstrFolder, strCmd) Then Return ""
                 End If
             End With
-            RetrieveXML = File.ReadAllText(lstrFolder & clsHttpConnection.DataFileName(strCmd))
-            If Not blnSave Then File.Delete(lstrFolder & clsHttpConnection.DataFileName(strCmd))
+            RetrieveXML = File.ReadAllText(lstrFile)
+            If Not blnSave Then File.Delete(lstrFile)
         Finally
             gHttpConn.ResetParams()
         End Try
@@ -40,8 +47,7 @@ Public Module modCommonCGI
     ''' <summary>Sends the document to the site controller with the "u" command for strCmd.</summary>
     Public Function SaveXMLtoSiteController(ByVal objDoc As XmlDocument, ByVal strCmd As String) As Boolean
         Try
-            gHttpConn.SiteIP = gstrHostAddress
-            gHttpConn.Cookie = gstrCookie
+            UseSession()
             Using gHttpConn.Send("u" & strCmd, Encoding.UTF8.GetBytes(objDoc.OuterXml))
             End Using
             Return True
