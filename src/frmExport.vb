@@ -94,12 +94,13 @@ Friend Class frmExport
                                                          MessageBoxIcon.Question,
                                                          Nothing)
 
+                ' Full paths, both ending in a separator, match only a folder below the old one, e.g.
+                ' old "C:\Data\", new "C:\Data\Out\", however each path writes its separators.
+                Dim blnBelowOld As Boolean = IO.Path.GetFullPath(newpath).StartsWith(IO.Path.GetFullPath(gstrUserDataPath))
                 If ret = DialogResult.Yes Then
-                    ' SelectedPath has no trailing "\" while the old path has one, so this matches
-                    ' only a folder below the old one, e.g. old "C:\Data\", new "C:\Data\Out".
-                    ' Then only the top-level files are copied, and File.Copy throws if a target
-                    ' exists.
-                    If objBrowser.SelectedPath.Contains(gstrUserDataPath) Then
+                    ' For a folder below the old one only the top-level files are copied, and
+                    ' File.Copy throws if a target exists.
+                    If blnBelowOld Then
                         pth = System.IO.Directory.GetFiles(gstrUserDataPath)
                         For ctr = 0 To pth.Length - 1
                             IO.File.Copy(pth(ctr), objBrowser.SelectedPath & "\" & IO.Path.GetFileName(pth(ctr)))
@@ -116,7 +117,16 @@ Friend Class frmExport
                                      MessageBoxIcon.Question,
                                      Nothing)
                 If ret = DialogResult.Yes Then 'They chose to delete the old location
-                    IO.Directory.Delete(gstrUserDataPath, True)
+                    ' A folder below the old one keeps the files just copied into it: only the old
+                    ' folder's own files are deleted.
+                    If blnBelowOld Then
+                        pth = System.IO.Directory.GetFiles(gstrUserDataPath)
+                        For ctr = 0 To pth.Length - 1
+                            IO.File.Delete(pth(ctr))
+                        Next ctr
+                    Else
+                        IO.Directory.Delete(gstrUserDataPath, True)
+                    End If
                 End If
 
                 ' The trailing "\" is kept for the direct concatenations elsewhere.
@@ -130,6 +140,8 @@ Friend Class frmExport
                 regThisApp.KeyStringValue = gstrUserDataPath
 
                 'Clear out the export items and re-populate
+                ' Without importCfg.xml (see Load) there is no list to rebuild.
+                If mImportExport Is Nothing Then Exit Sub
                 lstAvailCmds.Items.Clear()
                 ' The list is cleared and refilled together with GenerateEntries so list positions
                 ' keep matching mImportExport indexes.

@@ -27,6 +27,8 @@ Friend Class frmImport
         Dim intIdx As Integer
         Dim dlgFolder As New FolderBrowserDialog
         Try
+            ' Without importCfg.xml (see Load) there is no list to rebuild, so the path stays.
+            If mImportExport Is Nothing Then Exit Sub
 
             dlgFolder.Description = "Select Folder to Import From:"
             dlgFolder.SelectedPath = gstrUserDataPath
@@ -185,6 +187,7 @@ Friend Class frmImport
                             lblStatus.Text = "Importing: " & mImportExport.FileName(intIdx)
                             lblStatus.Refresh()
                             blnDoImport = ImportFiles(intIdx)
+                            If blnDoImport = False Then intFailed = intFailed + 1
                         End If
                     Catch fx As FaultException
                         strMsgTitle = ""
@@ -243,7 +246,9 @@ Friend Class frmImport
                 ' disabled above.
                 System.Windows.Forms.Application.DoEvents()
                 If mblnRequestCancel Then
-                    ' A cancel also skips the deferred registration step.
+                    ' A cancel also skips the deferred registration step, which then no longer
+                    ' counts as processed.
+                    If blnReqFilesRegistered Then intRemaining = intRemaining - 1
                     blnReqFilesRegistered = False
                     Exit For
                 End If
@@ -255,6 +260,8 @@ Friend Class frmImport
                     lblStatus.Text = "Importing: " & strPath
                     lblStatus.Refresh()
                     blnDoImport = ImportFiles(RegisterIndex)
+                    ' A throw is counted by its Catch below; only a False result is counted here.
+                    If blnDoImport = False Then intFailed = intFailed + 1
                 Catch fx As FaultException
                     'no LogException here
                     strMsgTitle = ""
@@ -278,7 +285,6 @@ Friend Class frmImport
                         lblStatus.Text = ex.Message
                     End If
                 End Try
-                If blnDoImport = False Then intFailed = intFailed + 1
             End If
             ' intRemaining counts only the selected items reached before a cancel, while
             ' intSelected counts every selected item. For example, 5 selected with a cancel after

@@ -73,15 +73,22 @@ Public Class ExportTests
     <Fact> Public Sub Browse_CopiesAndDeletesTheOldFilesOnRequest_SavesTheFolder_RebuildsTheList()
         StartLoggedOn()
         Export({"Departments"}, Reply(DialogResult.OK))
+        Dim inner = Path.Combine(Data, "inner")
+        Directory.CreateDirectory(inner)
+
+        Dim seen = Answering(Sub() gfrmExport.cmdBrowse.PerformClick(), PickFolder(inner), Reply(DialogResult.Yes), Reply(DialogResult.Yes))
+
+        Assert.Equal({"Browse For Folder", "Please Confirm", "Please Confirm"}, seen)
+        Assert.Equal({Path.Combine(inner, "departmentcfg.xml")}, Directory.GetFiles(Data, "*", SearchOption.AllDirectories))
         Dim other = Path.Combine(Root, "other")
         Directory.CreateDirectory(other)
         gfrmExport.lstAvailCmds.Items.Clear()
 
-        Dim seen = Answering(Sub() gfrmExport.cmdBrowse.PerformClick(), PickFolder(other), Reply(DialogResult.Yes), Reply(DialogResult.Yes))
+        seen = Answering(Sub() gfrmExport.cmdBrowse.PerformClick(), PickFolder(other), Reply(DialogResult.Yes), Reply(DialogResult.Yes))
 
         Assert.Equal({"Browse For Folder", "Please Confirm", "Please Confirm"}, seen)
         Assert.True(File.Exists(Path.Combine(other, "departmentcfg.xml")))
-        Assert.False(Directory.Exists(Data))
+        Assert.False(Directory.Exists(inner))
         Assert.Equal(other & "\", gstrUserDataPath)
         Assert.Equal(other & "\", Registry.CurrentUser.OpenSubKey("Software\Ixdara\" & Product).GetValue("LastExportPath"))
         Assert.Equal(AllItems, gfrmExport.lstAvailCmds.Items.Cast(Of String))
