@@ -88,7 +88,7 @@ Class clsImportExport
 
     Private Sub CreateEntries(ByVal prefix As String)
         Dim xn As XmlNode = Nothing
-        Dim xnl2 As XmlNodeList = Nothing
+        Dim xnlConfigItems As XmlNodeList = Nothing
         Dim strCmd As String = ""
         Dim ent As clsImportExportEntry = Nothing
 
@@ -100,9 +100,8 @@ Class clsImportExport
         Dim reg As clsRegisterType = Nothing
 
         Dim xnPrefix As XmlNode = Nothing
-        Dim j As Integer = 0
 
-        xnl2 = mConfig.SelectNodes("//icfg")
+        xnlConfigItems = mConfig.SelectNodes("//icfg")
         ' The folder is listed once, and every CheckFile call reuses that array.
         If (prefix = "u") Then
             Dim di As New IO.DirectoryInfo(gstrUserDataPath)
@@ -110,16 +109,15 @@ Class clsImportExport
             ' Prompts only when the folder has more than 10 files beyond the icfg count. For
             ' example, 50 nodes and 61 files prompts, but 60 files does not. Answering No leaves
             ' the list empty.
-            If (fileList.Length > (xnl2.Count + 10)) Then
+            If (fileList.Length > (xnlConfigItems.Count + 10)) Then
                 If (DisplayMessage("There are " & fileList.Length.ToString & " files in: " & gcstrCrLf & gstrUserDataPath & gcstrCrLf & "it may take several minutes to build the import list." & gcstrCrLf & gcstrCrLf & "Do you want to continue?", "Warning", MessageBoxButtons.YesNo, MessageBoxIcon.Warning, Nothing) = Windows.Forms.DialogResult.No) Then
                     Return
                 End If
             End If
         End If
-        If xnl2.Count = 0 Then Exit Sub
+        If xnlConfigItems.Count = 0 Then Exit Sub
 
-        For Each xn In xnl2
-            j = j + 1
+        For Each xn In xnlConfigItems
 
             ' A missing cmd child throws here and ends the whole build.
             strCmd = xn.SelectSingleNode("cmd").InnerText
@@ -222,7 +220,7 @@ Class clsImportExport
 
         ' Names are compared ordinally, so a file whose name differs from FileName only in letter
         ' case does not match.
-        Return If(fc.Any(Function(f1) f1.Name = entry.FileName), True, False)
+        Return fc.Any(Function(f1) f1.Name = entry.FileName)
 
     End Function
     ''' <summary>

@@ -15,8 +15,7 @@ Class clsImportExportEntry
 #Region "Property"
     Public Property EntryCommand() As String
         Get
-            Dim s As String = mCmd
-            Return s
+            Return mCmd
         End Get
         Set(ByVal Value As String)
             mCmd = Value
@@ -25,8 +24,7 @@ Class clsImportExportEntry
 
     Public Property Description() As String
         Get
-            Dim s As String = mDesc
-            Return s
+            Return mDesc
         End Get
         Set(ByVal Value As String)
             mDesc = Value
@@ -35,8 +33,7 @@ Class clsImportExportEntry
 
     Public Property FileName() As String
         Get
-            Dim s As String = mFilename
-            Return s
+            Return mFilename
         End Get
         Set(ByVal Value As String)
             mFilename = Value
@@ -45,8 +42,7 @@ Class clsImportExportEntry
 
     Public Property ParamType() As String
         Get
-            Dim s As String = mParamType
-            Return s
+            Return mParamType
         End Get
         Set(ByVal Value As String)
             mParamType = Value
@@ -55,8 +51,7 @@ Class clsImportExportEntry
 
     Public Property ParamValue() As String
         Get
-            Dim s As String = mParamValue
-            Return s
+            Return mParamValue
         End Get
         Set(ByVal Value As String)
             mParamValue = Value
@@ -68,8 +63,7 @@ Class clsImportExportEntry
     ''' </summary>
     Public Property CGIApp() As String
         Get
-            Dim s As String = mCgiApp
-            Return s
+            Return mCgiApp
         End Get
         Set(ByVal Value As String)
             mCgiApp = Value
