@@ -37,7 +37,7 @@ Public Class ImportExportContext
     Inherits ApplicationContext
     Friend Sub New()
         Dim objRegistry As New clsRegistry
-        Dim objRegistry1 As New clsRegistry
+        Dim objMachineRegistry As New clsRegistry
         Dim fiFileInfo As FileInfo = Nothing
         Try
             gblnIsInitializing = True
@@ -73,8 +73,8 @@ Public Class ImportExportContext
                 .SectionKey = gstrApplicationKey
                 .ValueKey = "LastExportPath"
                 If .ValueExists = False Then
-                    objRegistry1.ClassKey = RegistryHive.LocalMachine
-                    With objRegistry1
+                    objMachineRegistry.ClassKey = RegistryHive.LocalMachine
+                    With objMachineRegistry
                         .SectionKey = gstrApplicationKey
                         .ValueKey = "LastExportPath"
                         If .ValueExists Then
@@ -90,8 +90,8 @@ Public Class ImportExportContext
 
                 .ValueKey = "SharedData"
                 If .ValueExists = False Then
-                    objRegistry1.ClassKey = RegistryHive.LocalMachine
-                    With objRegistry1
+                    objMachineRegistry.ClassKey = RegistryHive.LocalMachine
+                    With objMachineRegistry
                         .SectionKey = gstrApplicationKey
                         .ValueKey = "SharedData"
                         If .ValueExists Then
@@ -177,7 +177,7 @@ Public Class ImportExportContext
                 .SectionKey = gstrApplicationKey
                 .ValueKey = "BackgroundColor"
                 If .ValueExists = False Then
-                    .KeyIntegerValue = 0
+                    .KeyIntegerValue = enuColorIndex.Random
                 End If
                 genuBackgroundImageIndex = CType(.KeyIntegerValue, enuColorIndex)
 

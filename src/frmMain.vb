@@ -11,7 +11,6 @@ Partial Public Class frmMain
     Private Sub frmMain_Load(eventSender As Object, eventArgs As EventArgs) Handles Me.Load
 
         Dim lclsWinRegistry As New clsRegistry
-        Dim lintTemp As Integer
 
         Try
             If gstrStartupPath.Contains("Program Files") Then
@@ -36,10 +35,9 @@ Partial Public Class frmMain
 
 				'Check if super size is enabled.
 				.ValueKey = "SuperSize"
-				lintTemp = .KeyIntegerValue
 				' Only a stored value of 1 turns super size on; 0 or any other value leaves it
 				' off.
-				gblnSuperSize = (lintTemp = 1)
+				gblnSuperSize = (.KeyIntegerValue = 1)
 				mnuOptionsSuperSizePLU.Checked = gblnSuperSize
 			End With
 
@@ -78,9 +76,9 @@ Partial Public Class frmMain
     Friend Sub SetBackGround()
 
         Dim lclsWinRegistry As New clsRegistry
-        Dim lintRandomImage As enuColorIndex
+        Dim lenuImageIndex As enuColorIndex
 
-        lintRandomImage = 0
+        lenuImageIndex = enuColorIndex.Random
 
         mnuBGColorRandom.Checked = False
         mnuBGColorYellow.Checked = False
@@ -92,18 +90,18 @@ Partial Public Class frmMain
         mnuBGColorMagenta.Checked = False
         mnuBGColorOrange.Checked = False
 
-        If genuBackgroundImageIndex = 0 Then
+        If genuBackgroundImageIndex = enuColorIndex.Random Then
             ' Int of NextDouble() * 8 gives 0 to 7, so adding 1 yields 1 to 8, one of the eight
             ' colour values. For example, 0.6 * 8 = 4.8, which gives 4 + 1 = 5.
-            lintRandomImage = CInt(Int(gRNG.NextDouble() * 8)) + 1
+            lenuImageIndex = CInt(Int(gRNG.NextDouble() * 8)) + 1
             mnuBGColorRandom.Checked = True
         Else
-            lintRandomImage = CType(genuBackgroundImageIndex, enuColorIndex)
+            lenuImageIndex = genuBackgroundImageIndex
         End If
 
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
 
-        Select Case lintRandomImage
+        Select Case lenuImageIndex
             Case enuColorIndex.Yellow
                 Me.BackgroundImage = My.Resources.BackgroundYellow
                 mnuBGColorYellow.Checked = True
@@ -129,8 +127,6 @@ Partial Public Class frmMain
                 Me.BackgroundImage = My.Resources.BackgroundBlue
                 mnuBGColorBlue.Checked = True
         End Select
-
-        Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
 
         With lclsWinRegistry
             .ClassKey = Microsoft.Win32.RegistryHive.CurrentUser
