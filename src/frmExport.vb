@@ -13,7 +13,6 @@ Friend Class frmExport
 	
     Private Sub frmExport_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim xmlDoc As Xml.XmlDocument = New Xml.XmlDocument
-        Dim mSettings As Xml.XmlReaderSettings = New Xml.XmlReaderSettings
 		
 		Try
             mBrowserTimer = New System.Timers.Timer
@@ -21,11 +20,6 @@ Friend Class frmExport
             ' repeating keystroke.
             mBrowserTimer.AutoReset = False
             mBrowserTimer.Interval = 500
-            With mSettings
-                .Async = False
-                .ValidationType = Xml.ValidationType.None
-                .XmlResolver = Nothing
-            End With
 
             ' gstrStartupPath must end with a separator, since the file name is appended directly.
             xmlDoc.Load(gstrStartupPath & "importCfg.xml")
@@ -172,7 +166,7 @@ Friend Class frmExport
         Dim xmlToSave As String = ""
         Dim i As Integer = 0
         Dim totalitems As Integer = 0
-        Dim successCount As Integer = 0
+        Dim attemptedCount As Integer = 0
         Dim failcount As Integer = 0
         Dim retval As DialogResult = Windows.Forms.DialogResult.None
         Dim currentFileName As String = ""
@@ -213,10 +207,9 @@ Friend Class frmExport
             ' order, as Load and Browse both do.
             For i = 0 To lstAvailCmds.Items.Count - 1
                 If lstAvailCmds.GetSelected(i) Then
-                    ' This counts attempted items, not successes; successes are successCount -
-                    ' failcount. For example, 5 selected with 2 failures reports "3 of 5 items
-                    ' completed successfully, 2 failed".
-                    successCount += 1
+                    ' Successes are attemptedCount - failcount. For example, 5 selected with 2
+                    ' failures reports "3 of 5 items completed successfully, 2 failed".
+                    attemptedCount += 1
                     lstAvailCmds.Refresh()
                     ' DoEvents lets the Cancel click and the Escape key run so they can set
                     ' mblnRequestCancel. The flag is only read after the current item finishes.
@@ -333,7 +326,7 @@ Friend Class frmExport
             Next i
 
             'Finished
-            Dim successItems = (successCount - failcount)
+            Dim successItems = (attemptedCount - failcount)
             If failcount > 0 Then
                 If mblnRequestCancel Then
                     lblStatus.Text = "Export Interrupted. " & successItems.ToString & " of " & totalitems.ToString & " items completed successfully, " & failcount.ToString & " failed"
@@ -352,14 +345,14 @@ Friend Class frmExport
                 End If
             Else
                 If mblnRequestCancel Then
-                    lblStatus.Text = "Export Interrupted. " & successCount.ToString & " of " & totalitems.ToString & " items completed successfully"
+                    lblStatus.Text = "Export Interrupted. " & attemptedCount.ToString & " of " & totalitems.ToString & " items completed successfully"
                     DisplayMessage(lblStatus.Text,
                                    "Operation Complete",
                                    MessageBoxButtons.OK,
                                    MessageBoxIcon.Warning,
                                    Nothing)
                 Else
-                    lblStatus.Text = successCount.ToString & " of " & totalitems.ToString & " items completed successfully"
+                    lblStatus.Text = attemptedCount.ToString & " of " & totalitems.ToString & " items completed successfully"
                     DisplayMessage(lblStatus.Text,
                                    "Operation Complete",
                                    MessageBoxButtons.OK,

@@ -136,7 +136,7 @@ Friend Class frmImport
         Dim intSelected As Integer = 0
         Dim intSucceeded As Integer = 0
         Dim intFailed As Integer = 0
-        Dim intRemaining As Integer = 0
+        Dim intAttempted As Integer = 0
         Dim intChoice As DialogResult = DialogResult.None
         Dim strMessage As String = ""
         Dim strXMessage As String = ""
@@ -150,7 +150,6 @@ Friend Class frmImport
             Me.cmdCancel.Text = "Cancel"
             Me.cmdImport.Enabled = False
             Me.cmdBrowse.Enabled = False
-            Me.cmdImport.Enabled = False
             Me.cmdSelectAll.Enabled = False
             ' While this is True, the Cancel button and the Escape key only request a cancel
             ' instead of closing the form.
@@ -171,7 +170,7 @@ Friend Class frmImport
             ' equal the mImportExport entry index used by Command, Item, FileName and ImportFiles.
             For intIdx = 0 To lstAvailCmds.Items.Count - 1
                 If lstAvailCmds.GetSelected(intIdx) Then
-                    intRemaining = intRemaining + 1
+                    intAttempted = intAttempted + 1
                     'get the command helper function
                     strFunc = mImportExport.Command(intIdx)
                     strXMessage = mImportExport(intIdx)
@@ -203,7 +202,6 @@ Friend Class frmImport
                         ElseIf fx.Message.ToLower.Contains("no credential") = True Then
                             strMsgTitle = "Credentials Expired"
                             blnTitleErr = True
-                            strXMessage = strXMessage
                             intButtons = MessageBoxButtons.OK
                         Else
                             strMsgTitle = "Fault Exception"
@@ -248,7 +246,7 @@ Friend Class frmImport
                 If mblnRequestCancel Then
                     ' A cancel also skips the deferred registration step, which then no longer
                     ' counts as processed.
-                    If blnReqFilesRegistered Then intRemaining = intRemaining - 1
+                    If blnReqFilesRegistered Then intAttempted = intAttempted - 1
                     blnReqFilesRegistered = False
                     Exit For
                 End If
@@ -286,10 +284,10 @@ Friend Class frmImport
                     End If
                 End Try
             End If
-            ' intRemaining counts only the selected items reached before a cancel, while
+            ' intAttempted counts only the selected items reached before a cancel, while
             ' intSelected counts every selected item. For example, 5 selected with a cancel after
             ' 2 were processed and 0 failures gives "2 of 5".
-            intSucceeded = intRemaining - intFailed
+            intSucceeded = intAttempted - intFailed
 
             If intFailed > 0 Then
                 If mblnRequestCancel Then
@@ -329,7 +327,6 @@ Friend Class frmImport
             Me.cmdCancel.Text = "Close"
             cmdImport.Enabled = True
             cmdBrowse.Enabled = True
-            cmdImport.Enabled = True
             cmdSelectAll.Enabled = True
             lstAvailCmds.Refresh()
             Cursor = Cursors.Default
